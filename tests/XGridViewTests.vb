@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Web
 Imports System.Web.UI
-Imports System.Web.UI.WebControls
 Imports Xunit
 
 ''' <summary>
