@@ -193,10 +193,11 @@ Public Class XGridView
             For r = 0 To Rows.Count - 1
                 For ci = 0 To Rows(r).Cells.Count - 1
                     ' ci is the cell's position in the row's Cells, which is the position
-                    ' RaisePostBackEvent looks up.
+                    ' RaisePostBackEvent looks up. The click stops at the cell, so a row click script
+                    ' can't post back over it.
                     Dim eventArgument As String = "cc;" & Rows(r).RowIndex.ToString() & ";" & ci.ToString()
 
-                    Rows(r).Cells(ci).Attributes.Add("onclick", Page.ClientScript.GetPostBackEventReference(Me, eventArgument))
+                    Rows(r).Cells(ci).Attributes.Add("onclick", "event.cancelBubble=true;" & Page.ClientScript.GetPostBackEventReference(Me, eventArgument))
                     Rows(r).Cells(ci).Attributes("onmouseover") = "this.style.cursor='hand';this.style.textDecoration='underline';"
                     Rows(r).Cells(ci).Attributes("onmouseout") = "this.style.textDecoration='none';"
                 Next

@@ -51,7 +51,8 @@ Public Class XGridViewTests
         Dim html = Render(grid)
         For r As Integer = 0 To 2
             For c As Integer = 0 To 1
-                Assert.Contains("<td onclick=""__doPostBack('grid','cc;" & r & ";" & c & "')""", html)
+                ' The click stops at the cell, so with EnableRowClick the row's postback can't replace it.
+                Assert.Contains("<td onclick=""event.cancelBubble=true;__doPostBack('grid','cc;" & r & ";" & c & "')""", html)
             Next
         Next
         Assert.DoesNotContain("<tr onclick", html)
