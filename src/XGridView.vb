@@ -145,11 +145,9 @@ Public Class XGridView
     <DefaultValue(False)> _
     Public Property EnableRowClick() As Boolean
         Get
-            Dim temp As Object
-            Dim booltemp As Boolean = False
-            temp = ViewState("EnableRowClick")
-            If Not (temp Is Nothing) Then booltemp = CBool(temp)
-            Return booltemp
+            Dim temp As Object = ViewState("EnableRowClick")
+            If temp Is Nothing Then Return False
+            Return CBool(temp)
         End Get
         Set(ByVal Value As Boolean)
             ViewState("EnableRowClick") = Value
@@ -158,11 +156,9 @@ Public Class XGridView
     <DefaultValue(False)> _
     Public Property EnableCellClick() As Boolean
         Get
-            Dim temp As Object
-            Dim booltemp As Boolean = False
-            temp = ViewState("EnableCellClick")
-            If Not (temp Is Nothing) Then booltemp = CBool(temp)
-            Return booltemp
+            Dim temp As Object = ViewState("EnableCellClick")
+            If temp Is Nothing Then Return False
+            Return CBool(temp)
         End Get
         Set(ByVal Value As Boolean)
             ViewState("EnableCellClick") = Value
