@@ -128,11 +128,11 @@ Public Class XGridView
         ElseIf eventArgument.StartsWith("cc") Then
             ' For "cc;2;4" the split gives "cc", "2" and "4", meaning row 2 and column 4.
             Dim values() As String = eventArgument.Split(";"c)
-            Dim RowIndex As Integer = CInt(values(1).ToString)
-            Dim ColIndex As Integer = CInt(values(2).ToString)
+            Dim RowIndex As Integer = CInt(values(1))
+            Dim ColIndex As Integer = CInt(values(2))
 
-            Dim e1 As New GridViewCellClickedEventArgs(Rows(RowIndex).Cells(ColIndex), Rows(RowIndex), ColIndex)
-            OnCellClicked(e1)
+            Dim e As New GridViewCellClickedEventArgs(Rows(RowIndex).Cells(ColIndex), Rows(RowIndex), ColIndex)
+            OnCellClicked(e)
         Else
             MyBase.RaisePostBackEvent(eventArgument)
         End If
